@@ -1,0 +1,12 @@
+Namespace CapacityPlanning
+Public Class CapacityScenario
+    Public Property ScenarioName As String
+    ''' <summary>
+    ''' Nested metric, risk and financial objects stay Nothing until assigned.
+    ''' </summary>
+    Public Property CapacityMetrics As CapacityMetricSet
+    Public Property RiskAssessment As CapacityRiskAssessment
+    Public Property FinancialImpact As FinancialImpactAnalysis
+    Public Property Likelihood As Double
+End Class
+End Namespace

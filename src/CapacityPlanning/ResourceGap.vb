@@ -1,0 +1,12 @@
+Namespace CapacityPlanning
+Public Class ResourceGap
+    Public Property ResourceType As String
+    Public Property RequiredQuantity As Integer
+    Public Property AvailableQuantity As Integer
+    ''' <summary>
+    ''' Stored as given; not recomputed when either quantity changes.
+    ''' </summary>
+    Public Property GapSize As Integer
+    Public Property Criticality As CriticalityLevel
+End Class
+End Namespace

@@ -1,0 +1,12 @@
+Namespace CapacityPlanning
+Public Class WorkloadImbalance
+    Public Property WorkerID As String
+    Public Property CurrentLoad As Double
+    Public Property AverageLoad As Double
+    ''' <summary>
+    ''' Stored as given; not recalculated from CurrentLoad and AverageLoad.
+    ''' </summary>
+    Public Property ImbalanceRatio As Double
+    Public Property ImpactLevel As ImbalanceImpactLevel
+End Class
+End Namespace
