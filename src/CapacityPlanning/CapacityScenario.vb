@@ -4,7 +4,7 @@ Public Class CapacityScenario
     ''' <summary>
     ''' Nested metric, risk and financial objects stay Nothing until assigned.
     ''' </summary>
-    Public Property CapacityMetrics As CapacityMetricSet
+    Public Property CapacityMetrics As CapacitySnapshot
     Public Property RiskAssessment As CapacityRiskAssessment
     Public Property FinancialImpact As FinancialImpactAnalysis
     Public Property Likelihood As Double

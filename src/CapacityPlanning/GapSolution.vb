@@ -1,7 +1,7 @@
 Namespace CapacityPlanning
 Public Class GapSolution
     Public Property SolutionID As String
-    Public Property SolutionType As SolutionCategory
+    Public Property SolutionType As CapacityStrategy
 
     ''' <summary>
     ''' Starts as Nothing; Cost uses Decimal so amounts stay exact.
@@ -9,6 +9,6 @@ Public Class GapSolution
     Public Property RequiredResources As Dictionary(Of String, Integer)
     Public Property ImplementationTime As TimeSpan
     Public Property Cost As Decimal
-    Public Property RiskLevel As ImplementationRisk
+    Public Property RiskLevel As RiskLevel
 End Class
 End Namespace

@@ -7,6 +7,6 @@ Public Class ResourceGap
     ''' Stored as given; not recomputed when either quantity changes.
     ''' </summary>
     Public Property GapSize As Integer
-    Public Property Criticality As CriticalityLevel
+    Public Property Criticality As ImpactLevel
 End Class
 End Namespace

@@ -7,6 +7,6 @@ Public Class SkillGap
     ''' Stored independently; Gap is not derived from the two counts.
     ''' </summary>
     Public Property Gap As Integer
-    Public Property Criticality As CriticalityLevel
+    Public Property Criticality As ImpactLevel
 End Class
 End Namespace

@@ -7,6 +7,6 @@ Public Class WorkloadImbalance
     ''' Stored as given; not recalculated from CurrentLoad and AverageLoad.
     ''' </summary>
     Public Property ImbalanceRatio As Double
-    Public Property ImpactLevel As ImbalanceImpactLevel
+    Public Property ImpactLevel As ImpactLevel
 End Class
 End Namespace

@@ -17,8 +17,8 @@ Namespace WeldaRo
             Return New Dictionary(Of DateTime, Integer)()
         End Function
 
-        Public Function PlanCapacity(forecast As Dictionary(Of DateTime, Integer), utilizationTarget As Double) As Dictionary(Of DateTime, i8BMj)
-            Return New Dictionary(Of DateTime, i8BMj)()
+        Public Function PlanCapacity(forecast As Dictionary(Of DateTime, Integer), utilizationTarget As Double) As Dictionary(Of DateTime, CapacityRequirement)
+            Return New Dictionary(Of DateTime, CapacityRequirement)()
         End Function
 
         ''' <summary>
@@ -30,15 +30,15 @@ Namespace WeldaRo
     End Class
 
     Public Class ConstraintEvaluator
-        Private _constraints As List(Of m0S8N)
-        Public Sub New(constraints As List(Of m0S8N))
+        Private _constraints As List(Of SchedulingConstraint)
+        Public Sub New(constraints As List(Of SchedulingConstraint))
             _constraints = constraints
         End Sub
 
         ''' <summary>
         ''' Returns 0.95 for any input, including an empty list.
         ''' </summary>
-        Public Function CalculateComplianceScore(schedules As List(Of s4Z8Y)) As Double
+        Public Function CalculateComplianceScore(schedules As List(Of ShiftAssignment)) As Double
             Return 0.95
         End Function
     End Class
@@ -55,7 +55,7 @@ Namespace WeldaRo
         ''' Returns the same list instance it was given, without calling objective, so changes to
         ''' the result also change initialSolution.
         ''' </summary>
-        Public Function Optimize(initialSolution As List(Of s4Z8Y), objective As Func(Of List(Of s4Z8Y), Double)) As List(Of s4Z8Y)
+        Public Function Optimize(initialSolution As List(Of ShiftAssignment), objective As Func(Of List(Of ShiftAssignment), Double)) As List(Of ShiftAssignment)
             Return initialSolution
         End Function
     End Class

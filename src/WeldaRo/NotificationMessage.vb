@@ -4,7 +4,7 @@ Public Class NotificationMessage
     Public Property Recipient As String
     Public Property Subject As String
     Public Property Body As String
-    Public Property Priority As MessagePriority
+    Public Property Priority As AlertPriority
     ''' <summary>
     ''' Timestamp stays Date.MinValue if it is never assigned.
     ''' </summary>

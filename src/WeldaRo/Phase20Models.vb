@@ -13,13 +13,13 @@ Public Property FairnessIndex As Double
 ''' Each inner list holds the shift assignments of one alternative schedule.
 ''' </summary>
 Public Property AlternativeSchedules As List(Of List(Of ShiftAssignment))
-Public Property ProblematicConstraints As List(Of m0S8N)
+Public Property ProblematicConstraints As List(Of SchedulingConstraint)
 End Class
 
 Public Class ConstraintViolation
 Public Property ConstraintID As String
 Public Property ViolationType As String
-Public Property Severity As d2H8M
+Public Property Severity As ConstraintPriority
 Public Property Impact As String
 End Class
 
@@ -28,7 +28,7 @@ Public Property WorkerID As String
 Public Property ShiftDate As Date
 Public Property StartTime As Date
 Public Property EndTime As Date
-Public Property ShiftType As Nq27D
+Public Property ShiftType As ShiftType
 Public Property AssignedProject As String
 End Class
 
@@ -48,7 +48,7 @@ Public Property StandardDeviation As Double
 Public Property Percentile90 As Double
 Public Property Percentile10 As Double
 Public Property OnTimeProbability As Double
-Public Property RiskFactors As List(Of q0CPi)
+Public Property RiskFactors As List(Of RiskFactor)
 ''' <summary>
 ''' A Tuple cannot be changed once made, so replace the whole interval to change one bound.
 ''' </summary>
@@ -94,14 +94,14 @@ End Class
 Public Class CapacityPlan
 Public Property PlanningHorizon As TimeSpan
 Public Property CurrentCapacity As CapacitySnapshot
-Public Property ProjectedRequirements As List(Of x7P0N)
-Public Property IdentifiedGaps As List(Of a5BKe)
-Public Property ProposedSolutions As List(Of Eo3q8)
-Public Property OptimizedAllocation As m2CLw
-Public Property RiskAssessment As d0A4Y
-Public Property FinancialImpact As Af3o9
+Public Property ProjectedRequirements As List(Of CapacityRequirement)
+Public Property IdentifiedGaps As List(Of ResourceGap)
+Public Property ProposedSolutions As List(Of GapSolution)
+Public Property OptimizedAllocation As ResourceAllocation
+Public Property RiskAssessment As CapacityRiskAssessment
+Public Property FinancialImpact As FinancialImpactAnalysis
 Public Property GeneratedDate As Date
-Public Property ScenarioAnalysis As Dictionary(Of String, Zy86Y)
+Public Property ScenarioAnalysis As Dictionary(Of String, CapacityScenario)
 End Class
 
 Public Class CapacitySnapshot

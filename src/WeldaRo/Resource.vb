@@ -6,7 +6,7 @@ Public Class Resource
     ''' Quantity is an Integer with no bound enforced, so negative values are accepted.
     ''' </summary>
     Public Property Quantity As Integer
-    Public Property Status As ResourceStatus
+    Public Property Status As EquipmentStatus
     Public Property LastMaintenance As Date
 End Class
 End Namespace

@@ -11,6 +11,6 @@ Public Class ScheduleEntry
     Public Property StartTime As Date
     Public Property EndTime As Date
     Public Property Location As String
-    Public Property Status As ScheduleStatus
+    Public Property Status As AvailabilityStatus
 End Class
 End Namespace

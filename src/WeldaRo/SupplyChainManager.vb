@@ -8,7 +8,7 @@ Namespace WeldaRo
         ''' <summary>
         ''' Gets or Sets AvailableResources
         ''' </summary>
-        Public Property AvailableResources() As List(Of Fp26N)
+        Public Property AvailableResources() As List(Of Resource)
         ''' <summary>
         ''' Gets or Sets PriceTrends
         ''' </summary>

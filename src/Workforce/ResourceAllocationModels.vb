@@ -88,7 +88,7 @@ Public Class WorkerPerformanceEvaluation
     Public Property OverallScore As Double
 
     ' Evaluation result
-    Public Property PerformanceCategory As PerformanceLevel
+    Public Property PerformanceCategory As PerformanceRating
     ''' <summary>
     ''' Recommendations starts as Nothing because no list is created here, so a caller must assign
     ''' one before adding items.
@@ -149,7 +149,7 @@ Public Class WorkerIncident
     Public Property WorkerID As String
     Public Property IncidentDate As DateTime
     Public Property IncidentType As IncidentCategory
-    Public Property Severity As SeverityLevel
+    Public Property Severity As IncidentSeverity
     Public Property Description As String
     Public Property Resolution As String
 End Class

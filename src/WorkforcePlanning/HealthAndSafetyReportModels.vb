@@ -53,7 +53,7 @@ Public Class ConfidenceInterval
 End Class
 
 Public Class TrendAnalysisResult
-    Public Property TrendDirection As TrendDirectionType
+    Public Property TrendDirection As TrendDirection
     Public Property RateOfChange As Double
     Public Property StatisticalSignificance As Double
 End Class
@@ -112,7 +112,7 @@ End Class
 
 Public Class SchedulingConstraint
     Public Property ConstraintID As String
-    Public Property ConstraintType As ConstraintKind
+    Public Property ConstraintType As ConstraintType
     Public Property WorkerID As String
     Public Property ProjectID As String
     ''' <summary>
@@ -120,7 +120,7 @@ Public Class SchedulingConstraint
     ''' </summary>
     Public Property StartDate As Date
     Public Property EndDate As Date
-    Public Property Priority As PriorityLevel
+    Public Property Priority As ConstraintPriority
 End Class
 
 End Namespace

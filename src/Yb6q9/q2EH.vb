@@ -7,6 +7,8 @@ Namespace Yb6q9
 Partial Public Class q2EH
     Inherits System.Windows.Forms.Form
 
+    Private Saizenmen As Boolean
+
     ''' <summary>
     ''' Returns whatever WriteCsv reports; an exception raised here is shown in a message box and
     ''' the function returns False.
