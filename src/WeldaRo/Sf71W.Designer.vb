@@ -18,6 +18,58 @@ Partial Class Sf71W
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
 
+    'NOTE: The following procedure is required by the Windows Form Designer
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.texflawo = New System.Windows.Forms.TextBox()
+        Me.Cittextlarb = New System.Windows.Forms.RichTextBox()
+        Me.btnsave = New System.Windows.Forms.Button()
+        Me.SuspendLayout()
+        '
+        'texflawo
+        '
+        Me.texflawo.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+            Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.texflawo.Location = New System.Drawing.Point(12, 12)
+        Me.texflawo.Name = "texflawo"
+        Me.texflawo.Size = New System.Drawing.Size(262, 19)
+        Me.texflawo.TabIndex = 0
+        '
+        'btnsave
+        '
+        Me.btnsave.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.btnsave.Location = New System.Drawing.Point(280, 10)
+        Me.btnsave.Name = "btnsave"
+        Me.btnsave.Size = New System.Drawing.Size(75, 23)
+        Me.btnsave.TabIndex = 1
+        Me.btnsave.Text = "Save"
+        '
+        'Cittextlarb
+        '
+        Me.Cittextlarb.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+            Or System.Windows.Forms.AnchorStyles.Left) _
+            Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.Cittextlarb.Location = New System.Drawing.Point(12, 41)
+        Me.Cittextlarb.Name = "Cittextlarb"
+        Me.Cittextlarb.Size = New System.Drawing.Size(343, 240)
+        Me.Cittextlarb.TabIndex = 2
+        Me.Cittextlarb.Text = ""
+        '
+        'Sf71W
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(367, 293)
+        Me.Controls.Add(Me.Cittextlarb)
+        Me.Controls.Add(Me.btnsave)
+        Me.Controls.Add(Me.texflawo)
+        Me.Name = "Sf71W"
+        Me.Text = "Sf71W"
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
     Friend WithEvents texflawo As System.Windows.Forms.TextBox
     Friend WithEvents Cittextlarb As System.Windows.Forms.RichTextBox
     Friend WithEvents btnsave As System.Windows.Forms.Button

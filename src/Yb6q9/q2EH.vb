@@ -18,6 +18,18 @@ Partial Public Class q2EH
         Try
             Dim rows()() As String = Nothing
             Dim fields() As String = Nothing
+            Dim lines As New List(Of String())
+
+            ' The header texts come first, then one line for each row the user filled; the grid's
+            ' empty new row is left out and an empty cell becomes "".
+            fields = dgv.Columns.Cast(Of DataGridViewColumn)().Select(Function(column) column.HeaderText).ToArray()
+            lines.Add(fields)
+            For Each row As DataGridViewRow In dgv.Rows
+                If Not row.IsNewRow Then
+                    lines.Add(row.Cells.Cast(Of DataGridViewCell)().Select(Function(cell) Convert.ToString(cell.Value)).ToArray())
+                End If
+            Next
+            rows = lines.ToArray()
 
             SaveGridToCsv = WriteCsv(filePath, rows)
             Exit Function
@@ -364,6 +376,24 @@ Partial Public Class q2EH
         Me.TopMost = Not Me.TopMost 'TopMostの設定
         ' Saizenmen always ends equal to the new TopMost value.
         If Me.TopMost = True Then Saizenmen = True Else Saizenmen = False
+    End Sub
+    ''' <summary>
+    ''' Asks for a file name and saves the grid there as CSV.
+    ''' </summary>
+    Private Sub SaveCsvButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Using dialog As New SaveFileDialog()
+            dialog.Filter = "CSV (*.csv)|*.csv"
+            If dialog.ShowDialog(Me) = DialogResult.OK Then SaveGridToCsv(GridView, dialog.FileName)
+        End Using
+    End Sub
+    ''' <summary>
+    ''' Opens a note window in front; ChildForm_FormClosed restores TopMost when it closes.
+    ''' </summary>
+    Private Sub OpenNoteButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim note As New WeldaRo.Sf71W()
+        AddHandler note.FormClosed, AddressOf ChildForm_FormClosed
+        Me.TopMost = False
+        note.Show()
     End Sub
     Private Sub NoOpHandler1(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim indate As String
