@@ -61,13 +61,10 @@ Namespace WeldaRo
 
         ' 计算最优路线
         Public Function FindOptimalRoute(trainId As String, destination As String) As List(Of String)
-            ' Breadth-first search that marks a station visited when it is dequeued, not when it
-            ' is queued. A station can therefore sit in the queue on several paths but is expanded
-            ' only once. The result is the cheapest of the paths this search produces, which is
-            ' not every simple path in the graph.
+            ' Breadth-first search over simple paths: each path goes on to any station not already
+            ' on that path, so every simple path to the destination is costed and the cheapest wins.
             Dim allRoutes As New List(Of String)
             Dim startPosition As String = currentTrainPositions(trainId)
-            Dim visited As New HashSet(Of String)
             Dim pending As New Queue(Of Tuple(Of String, List(Of String)))
             Dim bestRoute As List(Of String) = Nothing
             Dim bestCost As Double = Double.MaxValue
@@ -83,8 +80,7 @@ Namespace WeldaRo
                 Dim node As String = current.Item1
                 Dim currentPath As List(Of String) = current.Item2
 
-                ' The destination is tested before the visited check and is never marked visited,
-                ' so every path that arrives at it is costed rather than only the first.
+                ' A path ends at the destination, so every path that arrives at it is costed.
                 If node = destination Then
                     ' 找到一条路由
                     Dim cost As Double = CalculateRouteCost(currentPath)
@@ -97,15 +93,9 @@ Namespace WeldaRo
                     Continue While
                 End If
 
-                If visited.Contains(node) Then
-                    Continue While
-                End If
-
-                visited.Add(node)
-
                 ' 获取当前点的所有连接
                 For Each neighbor As String In GetConnections(node)
-                    If Not visited.Contains(neighbor) Then
+                    If Not currentPath.Contains(neighbor) Then
                         Dim newPath As New List(Of String)(currentPath)
                         newPath.Add(neighbor)
                         pending.Enqueue(New Tuple(Of String, List(Of String))(neighbor, newPath))
@@ -273,9 +263,9 @@ Namespace WeldaRo
                     Return currentPath
                 End If
 
-                ' The avoided station is excluded both when queued and when dequeued, so it is
-                ' never expanded, including when it is the start.
-                If visited.Contains(node) OrElse node = avoidPosition Then
+                ' The avoided station is excluded when queued, so only stations after the start are
+                ' avoided; the start itself, where a train in conflict stands, is left behind.
+                If visited.Contains(node) Then
                     Continue While
                 End If
 
@@ -564,9 +554,12 @@ Namespace WeldaRo
             Return Math.Max(0, onRouteRatio - deviationPenalty)
         End Function
 
-        ' 获取列车的原计划位置（简化实现）
+        ' 获取列车的原计划位置
         Private Function GetOriginalPlannedPosition(trainId As String) As String
-            Return currentTrainPositions(trainId)
+            ' A train on its stored route is where its plan has it; otherwise the plan has it at
+            ' the route's first station.
+            Dim route As List(Of String) = trainRoutes(trainId)
+            Return If(route.Contains(currentTrainPositions(trainId)), currentTrainPositions(trainId), route.FirstOrDefault())
         End Function
 
         ' 根据路线状况建议维护
@@ -638,10 +631,17 @@ Namespace WeldaRo
             Return xml.ToString()
         End Function
 
-        ' 从XML格式导入系统数据（简化实现）
+        ' 从XML格式导入系统数据
         Public Sub ImportFromXml(xmlData As String)
-            ' 实际实现会解析XML数据
-            ' 这里只是模拟导入成功
+            ' Reads what ExportToXml writes: each Train sets that train's comma-joined route and
+            ' each Track that station's condition.
+            Dim document As XDocument = XDocument.Parse(xmlData)
+            For Each train As XElement In document.Descendants("Train")
+                trainRoutes(CStr(train.Attribute("id"))) = train.Value.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries).ToList()
+            Next
+            For Each track As XElement In document.Descendants("Track")
+                trackConditions(CStr(track.Attribute("id"))) = CInt(track.Value)
+            Next
             systemStatus = "Data Imported"
             routeChangeHistory.Add($"{DateTime.Now}: System data imported from XML")
         End Sub
@@ -752,14 +752,15 @@ Namespace WeldaRo
             Dim watch As New Stopwatch()
             watch.Start()
 
-            Dim currentRoute As List(Of String) = Nothing
+            Dim currentRoute As New List(Of String)(trainRoutes(trainId))
             Dim bestRoute As New List(Of String)(currentRoute)
-            Dim bestCost As Double
+            Dim bestCost As Double = CalculateRouteCost(currentRoute)
             Dim iteration As Integer = 0
 
             While iteration < maxIterations AndAlso watch.ElapsedMilliseconds < 5000 ' 5秒超时
                 Dim candidateRoute As List(Of String) = PerturbRoute(currentRoute)
-                Dim candidateCost As Double
+                ' An invalid candidate can't win.
+                Dim candidateCost As Double = If(ValidateRoute(trainId, candidateRoute), CalculateRouteCost(candidateRoute), Double.MaxValue)
 
                 If candidateCost < bestCost Then
                     bestRoute = New List(Of String)(candidateRoute)
@@ -782,7 +783,8 @@ Namespace WeldaRo
             ' within the same clock tick.
             Dim rng As New Random(Guid.NewGuid().GetHashCode())
 
-            If perturbed.Count > 2 Then
+            ' Two inner stations are needed for a swap; a shorter route comes back unchanged.
+            If perturbed.Count > 3 Then
                 Dim firstIndex As Integer = rng.Next(1, perturbed.Count - 1)
                 Dim secondIndex As Integer = rng.Next(1, perturbed.Count - 1)
                 While secondIndex = firstIndex
@@ -853,17 +855,17 @@ Namespace WeldaRo
             Dim schedules As New List(Of MaintenanceSchedule)
             Dim baseDate As DateTime = DateTime.Now
 
-            For Each segment As Object In New Object()
+            For Each segment As Object In trackConditions.Keys.Select(Function(station) New With {.SegmentID = station})
                 Dim risk As Double = CalculateMaintenanceRisk(CStr(segment.SegmentID))
                 Dim intervalDays As Integer = Math.Max(1, CInt(30 - (risk * 25))) ' 越高的风险，维护间隔越短
 
                 Dim schedule As New MaintenanceSchedule() With {
                     .SegmentID = CStr(segment.SegmentID),
-                    .ScheduledDate = baseDate.AddDays(1),
+                    .ScheduledDate = baseDate.AddDays(intervalDays),
                     .Priority = If(risk > 0.7, MaintenancePriority.Critical, If(risk > 0.4, MaintenancePriority.High, MaintenancePriority.Normal)),
                     .EstimatedDuration = TimeSpan.FromHours(2 + (risk * 4)) ' 越高风险，维护时间越长
                 }
-                schedules.Add(schedule)
+                If intervalDays <= daysAhead Then schedules.Add(schedule)
             Next
 
             Return schedules.OrderBy(Function(item) item.Priority).ToList()
@@ -872,8 +874,8 @@ Namespace WeldaRo
         ' 计算维护风险
         Private Function CalculateMaintenanceRisk(segmentId As String) As Double
             Dim baseRisk As Double = 0.1
-            Dim loadFactor As Double
-            Dim conditionFactor As Double = 0.5
+            Dim loadFactor As Double = GetTrainsAtStation(segmentId).Count * 0.1
+            Dim conditionFactor As Double = trackConditions(segmentId) * 0.25
             Dim ageFactor As Double = 0.3
 
             Return Math.Min(1.0, baseRisk + loadFactor + conditionFactor + ageFactor)
@@ -882,9 +884,21 @@ Namespace WeldaRo
         ' 动态调整重新路由
         Public Sub RerouteDynamically()
             Dim conflictPatterns As Dictionary(Of String, Integer) = IdentifyConflictPatterns()
-            Dim hotspots As List(Of String) = Nothing
+            Dim hotspots As List(Of String) = conflictPatterns.OrderByDescending(Function(pattern) pattern.Value).Select(Function(pattern) pattern.Key).ToList()
 
             For Each segment As String In hotspots
+                ' A train whose route passes the hotspot after its current station and before its
+                ' last one is sent around it. ToList lets trainRoutes be updated inside the loop.
+                For Each trainId As String In trainRoutes.Keys.ToList()
+                    Dim route As List(Of String) = trainRoutes(trainId)
+                    Dim index As Integer = route.IndexOf(segment)
+                    If index > route.IndexOf(currentTrainPositions(trainId)) AndAlso index < route.Count - 1 Then
+                        Dim alternativeRoute As List(Of String) = FindAlternativeRoute(trainId, segment)
+                        If alternativeRoute.Count > 0 Then
+                            UpdateTrainRoute(trainId, alternativeRoute)
+                        End If
+                    End If
+                Next
             Next
         End Sub
 
@@ -893,7 +907,9 @@ Namespace WeldaRo
             Dim patterns As New Dictionary(Of String, Integer)()
             Dim segments As List(Of String) = Nothing
 
-            For Each conflict As Object In New Object()
+            For Each conflict As Object In PredictConflicts(10)
+                ' The station follows the message prefix, as ResolveConflicts reads its own.
+                segments = New List(Of String) From {CStr(conflict).Replace("Predicted conflict at ", "").Split(" "c)(0)}
                 For Each segment As String In segments
                     If patterns.ContainsKey(segment) Then
                         patterns(segment) += 1
