@@ -924,14 +924,21 @@ Namespace WeldaRo
 
         ' 预测列车延误
         Public Function PredictTrainDelay(trainId As String, hoursAhead As Integer) As DelayPrediction
-            ' 模拟延误预测
-            Dim historicalData As List(Of Object) = Nothing
-            Dim trainingData As List(Of Double()) = Nothing
+            ' 用过去7天每小时的样本记录训练延误模型
+            Dim route As List(Of String) = trainRoutes(trainId)
+            Dim historicalData As New List(Of Object)
+            Dim startTime As DateTime = DateTime.Now.Date.AddDays(-7)
+            For hourOffset As Integer = 0 To 7 * 24 - 1
+                Dim average As Double = If(historicalData.Count > 0, historicalData.Average(Function(item) CDbl(item.DelayMinutes)), 0)
+                historicalData.Add(CreateDelayRecord(route(hourOffset Mod route.Count), startTime.AddHours(hourOffset), average))
+            Next
+            Dim trainingData As List(Of Double()) = ConvertTrainingData(historicalData)
             Dim targets As Double() = historicalData.Select(Function(record) CDbl(record.DelayMinutes)).ToArray()
-            Dim model As Object = New Object()
+            Dim model As Object = New LinearRegressionModel()
             model.Train(trainingData, targets)
 
-            Dim features As Double() = Nothing
+            Dim averageDelay As Double = targets.Average()
+            Dim features As Double() = ConvertTrainingData(New List(Of Object) From {CreateDelayRecord(currentTrainPositions(trainId), DateTime.Now.AddHours(hoursAhead), averageDelay)})(0)
             Dim predictedDelay As Double = CDbl(model.Predict(features))
             Dim confidence As Double = CDbl(model.GetPredictionConfidence(features))
 
@@ -941,6 +948,20 @@ Namespace WeldaRo
                 .ConfidenceLevel = confidence,
                 .PredictionTimestamp = DateTime.Now,
                 .ValidUntil = DateTime.Now.AddHours(hoursAhead)
+            }
+        End Function
+
+        ' 生成一条延误样本记录：轨道状况越差、负载越高，延误越长
+        Private Function CreateDelayRecord(station As String, time As DateTime, averageDelay As Double) As DelayRecord
+            Dim load As Double = GetSampleLoad(time)
+            Return New DelayRecord() With {
+                .HourOfDay = time.Hour,
+                .DayOfWeek = CInt(time.DayOfWeek),
+                .WeatherCondition = 0,
+                .TrackCondition = trackConditions(station),
+                .TrainLoad = load,
+                .HistoricalAverageDelay = averageDelay,
+                .DelayMinutes = 1 + trackConditions(station) * 6 + load * 0.05
             }
         End Function
 
@@ -968,35 +989,42 @@ Namespace WeldaRo
         ' 模拟优化路线
         Public Function OptimizeTrafficFlow() As FlowOptimizationResult
             Dim startTime As DateTime = DateTime.Now
-            Dim bottlenecks As List(Of Bottleneck) = Nothing
+            Dim bottlenecks As List(Of Bottleneck) = IdentifyBottlenecks()
 
             ' 模拟优化结果
             Dim result As New FlowOptimizationResult() With {
                 .OptimizationTime = DateTime.Now.Subtract(startTime),
+                .TotalTrainsOptimized = currentTrainPositions.Count,
                 .IdentifiedBottlenecks = bottlenecks
             }
 
             Return result
         End Function
 
-        ' 模拟识别瓶颈
-        Private Function IdentifyBottlenecks() As Object
-            Dim graph As Object = New Object()
-            Dim segments As List(Of Object) = Nothing
+        ' 识别瓶颈
+        Private Function IdentifyBottlenecks() As List(Of Bottleneck)
+            Dim bottlenecks As New List(Of Bottleneck)
 
-            For Each segment As Object In segments
-                graph.AddNode(segment.SegmentID)
+            For Each segment As String In trackConditions.Keys
+                ' The load is the trains whose route, from their current station on, passes the
+                ' station; its capacity is its number of connections.
+                Dim load As Integer = trainRoutes.Where(Function(route) route.Value.Skip(Math.Max(0, route.Value.IndexOf(currentTrainPositions(route.Key)))).Contains(segment)).Count()
+                Dim capacity As Integer = GetConnections(segment).Count
+                If load > capacity Then
+                    bottlenecks.Add(New Bottleneck() With {.SegmentID = segment, .CurrentLoad = load, .Capacity = capacity, .Severity = load / capacity})
+                End If
             Next
 
-            Return graph
+            Return bottlenecks
         End Function
 
         ' 生成时序预测
         Public Function ForecastLoad(historyLength As Integer) As List(Of LoadForecast)
             Dim historicalLoad As Double() = GetHistoricalLoadData()
-            Dim normalizedLoad As Double() = Nothing
-            Dim trainingSet As List(Of Double()) = Nothing
-            Dim model As Object = New Object()
+            Dim normalizedLoad As Double() = historicalLoad.Select(Function(load) load / 100).ToArray()
+            ' Each sample is historyLength values followed by the value that came next.
+            Dim trainingSet As List(Of Double()) = Enumerable.Range(0, normalizedLoad.Length - historyLength).Select(Function(start) normalizedLoad.Skip(start).Take(historyLength + 1).ToArray()).ToList()
+            Dim model As Object = New AutoregressiveModel()
             model.Train(trainingSet, epochs:=100, learningRate:=0.01)
 
             ' 使用训练数据预测未来时间点
@@ -1025,12 +1053,20 @@ Namespace WeldaRo
             For dayOffset As Integer = 0 To 30
                 Dim currentDate As DateTime = startDate.AddDays(dayOffset)
                 For hour As Integer = 0 To 23
-                    Dim load As Integer = 12
+                    Dim load As Integer = GetSampleLoad(currentDate.Date.AddHours(hour))
                     loads.Add(load)
                 Next
             Next
 
             Return loads.ToArray()
+        End Function
+
+        ' 示例负载（0-100）：早晚高峰高于夜间，周末较低
+        Private Function GetSampleLoad(time As DateTime) As Double
+            ' About 20 at night, peaks of about 70 at 8:00 and 65 at 18:00; weekends carry 60%.
+            Dim load As Double = 20 + 50 * Math.Exp(-((time.Hour - 8) ^ 2) / 4) + 45 * Math.Exp(-((time.Hour - 18) ^ 2) / 4)
+            If time.DayOfWeek = DayOfWeek.Saturday OrElse time.DayOfWeek = DayOfWeek.Sunday Then load *= 0.6
+            Return Math.Min(100, load)
         End Function
 
         ' 模拟紧急协调
@@ -1469,6 +1505,127 @@ Namespace WeldaRo
             Public Property Velocity As Double()
             Public Property BestPosition As Double()
             Public Property BestFitness As Double
+        End Class
+
+        Public Class DelayRecord
+            Public Property HourOfDay As Integer
+            Public Property DayOfWeek As Integer
+            Public Property WeatherCondition As Integer
+            Public Property TrackCondition As Integer
+            Public Property TrainLoad As Double
+            Public Property HistoricalAverageDelay As Double
+            Public Property DelayMinutes As Double
+        End Class
+
+        ''' <summary>
+        ''' Linear autoregressive model: the next value is a weighted sum of the previous ones plus
+        ''' a bias, fitted by stochastic gradient descent.
+        ''' </summary>
+        Public Class AutoregressiveModel
+            Private weights As Double()
+            Private bias As Double
+
+            ''' <summary>
+            ''' Each sample holds the previous values followed by the value to predict.
+            ''' </summary>
+            Public Sub Train(trainingSet As List(Of Double()), epochs As Integer, learningRate As Double)
+                weights = New Double(trainingSet(0).Length - 2) {}
+                bias = 0
+                For epoch As Integer = 1 To epochs
+                    For Each sample As Double() In trainingSet
+                        Dim errorValue As Double = Predict(sample) - sample(weights.Length)
+                        For i As Integer = 0 To weights.Length - 1
+                            weights(i) -= learningRate * errorValue * sample(i)
+                        Next
+                        bias -= learningRate * errorValue
+                    Next
+                Next
+            End Sub
+
+            Private Function Predict(values As IList(Of Double)) As Double
+                Dim result As Double = bias
+                For i As Integer = 0 To weights.Length - 1
+                    result += weights(i) * values(i)
+                Next
+                Return result
+            End Function
+
+            ''' <summary>
+            ''' Predicts steps values one after another from the last values, each kept within 0-1.
+            ''' </summary>
+            Public Function PredictSequence(seed As Double(), steps As Integer) As Double()
+                Dim window As New List(Of Double)(seed)
+                Dim predictions As New List(Of Double)
+                For stepIndex As Integer = 1 To steps
+                    Dim nextValue As Double = Math.Max(0, Math.Min(1, Predict(window.Skip(window.Count - weights.Length).ToList())))
+                    predictions.Add(nextValue)
+                    window.Add(nextValue)
+                Next
+                Return predictions.ToArray()
+            End Function
+        End Class
+
+        ''' <summary>
+        ''' Least-squares linear regression with an intercept, solved from the normal equations.
+        ''' </summary>
+        Public Class LinearRegressionModel
+            Private coefficients As Double()
+            Private rSquared As Double
+
+            Public Sub Train(data As List(Of Double()), targets As Double())
+                Dim size As Integer = data(0).Length + 1
+                Dim matrix(size - 1, size) As Double
+                For row As Integer = 0 To data.Count - 1
+                    Dim x As Double() = New Double() {1.0}.Concat(data(row)).ToArray()
+                    For i As Integer = 0 To size - 1
+                        For j As Integer = 0 To size - 1
+                            matrix(i, j) += x(i) * x(j)
+                        Next
+                        matrix(i, size) += x(i) * targets(row)
+                    Next
+                Next
+                ' A small ridge term keeps the system solvable when a feature never changes.
+                For i As Integer = 0 To size - 1
+                    matrix(i, i) += 0.000001
+                Next
+                ' Gaussian elimination with partial pivoting.
+                For column As Integer = 0 To size - 1
+                    Dim pivot As Integer = column
+                    For r As Integer = column + 1 To size - 1
+                        If Math.Abs(matrix(r, column)) > Math.Abs(matrix(pivot, column)) Then pivot = r
+                    Next
+                    For j As Integer = 0 To size
+                        Dim temp As Double = matrix(column, j)
+                        matrix(column, j) = matrix(pivot, j)
+                        matrix(pivot, j) = temp
+                    Next
+                    For r As Integer = 0 To size - 1
+                        If r <> column Then
+                            Dim factor As Double = matrix(r, column) / matrix(column, column)
+                            For j As Integer = column To size
+                                matrix(r, j) -= factor * matrix(column, j)
+                            Next
+                        End If
+                    Next
+                Next
+                coefficients = Enumerable.Range(0, size).Select(Function(i) matrix(i, size) / matrix(i, i)).ToArray()
+
+                Dim mean As Double = targets.Average()
+                Dim totalSquares As Double = targets.Sum(Function(target) (target - mean) ^ 2)
+                Dim residualSquares As Double = Enumerable.Range(0, data.Count).Sum(Function(row) (targets(row) - Predict(data(row))) ^ 2)
+                rSquared = If(totalSquares > 0, Math.Max(0, Math.Min(1, 1 - residualSquares / totalSquares)), 1)
+            End Sub
+
+            Public Function Predict(features As Double()) As Double
+                Return coefficients(0) + features.Select(Function(value, i) value * coefficients(i + 1)).Sum()
+            End Function
+
+            ''' <summary>
+            ''' The fit's R squared, between 0 and 1.
+            ''' </summary>
+            Public Function GetPredictionConfidence(features As Double()) As Double
+                Return rSquared
+            End Function
         End Class
 
         Public Enum LoadPatternType As Integer
