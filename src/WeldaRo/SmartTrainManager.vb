@@ -247,6 +247,11 @@ Namespace WeldaRo
                 Return New List(Of String)
             End If
 
+            Return FindShortestPath(startPosition, destination, avoidPosition)
+        End Function
+
+        ' 查找站点最少的路径（避开指定站点，起点除外）
+        Private Function FindShortestPath(startPosition As String, destination As String, avoidPosition As String) As List(Of String)
             Dim visited As New HashSet(Of String)
             Dim pending As New Queue(Of Tuple(Of String, List(Of String)))
 
@@ -493,7 +498,11 @@ Namespace WeldaRo
         Public Function GetSpeedAdjustment(trainId As String) As Double
             ' Throws KeyNotFoundException for an unknown train or for a station with no condition
             ' entry.
-            Dim position As String = currentTrainPositions(trainId)
+            Return GetStationSpeedFactor(currentTrainPositions(trainId))
+        End Function
+
+        ' 站点的速度系数
+        Private Function GetStationSpeedFactor(position As String) As Double
             Dim condition As Integer = trackConditions(position)
 
             ' 基于轨道状况调整速度
@@ -815,6 +824,9 @@ Namespace WeldaRo
             ' 处理每个优先级组
             For Each group As KeyValuePair(Of String, List(Of String)) In conflictGroups
                 Dim adjustments As List(Of PriorityAdjustment) = GeneratePriorityAdjustments(group.Value)
+                For Each adjustment As PriorityAdjustment In adjustments
+                    routeChangeHistory.Add($"{DateTime.Now}: Delay {adjustment.TrainID} by {adjustment.ParameterValue} minutes")
+                Next
             Next
         End Sub
 
@@ -823,7 +835,8 @@ Namespace WeldaRo
             Dim groups As New Dictionary(Of String, List(Of String))()
             Dim groupKey As String = Nothing
 
-            For Each train As Object In New Object()
+            For Each train As Object In GetTrainStates()
+                groupKey = CStr(train.Priority)
                 If Not groups.ContainsKey(groupKey) Then
                     groups(groupKey) = New List(Of String)()
                 End If
@@ -836,7 +849,7 @@ Namespace WeldaRo
         ' 生成优先级调整
         Private Function GeneratePriorityAdjustments(trains As List(Of String)) As List(Of PriorityAdjustment)
             Dim adjustments As New List(Of PriorityAdjustment)()
-            Dim trainInfos As List(Of Object) = Nothing
+            Dim trainInfos As List(Of Object) = GetTrainStates().Where(Function(state) trains.Contains(state.TrainID)).OrderBy(Function(state) state.TrainID).Cast(Of Object)().ToList()
 
             For i As Integer = 1 To trainInfos.Count - 1
                 Dim adjustment As New PriorityAdjustment() With {
@@ -848,6 +861,39 @@ Namespace WeldaRo
             Next
 
             Return adjustments
+        End Function
+
+        ' 由各字典生成每列列车的运行状态
+        Private Function GetTrainStates() As List(Of TrainState)
+            Dim states As New List(Of TrainState)
+
+            For Each entry In currentTrainPositions
+                Dim route As List(Of String) = trainRoutes(entry.Key)
+                Dim index As Integer = route.IndexOf(entry.Value)
+                Dim nextStation As String = If(index < route.Count - 1, route(index + 1), entry.Value)
+                Dim others As List(Of String) = currentTrainPositions.Where(Function(other) other.Key <> entry.Key).Select(Function(other) other.Value).ToList()
+
+                ' 1000 per station along the route up to the first one where another train stands.
+                Dim distance As Double = If(others.Contains(entry.Value), 0, Double.MaxValue)
+                For ahead As Integer = index + 1 To route.Count - 1
+                    If distance <> Double.MaxValue Then Exit For
+                    If others.Contains(route(ahead)) Then distance = 1000 * (ahead - index)
+                Next
+
+                states.Add(New TrainState() With {
+                    .TrainID = entry.Key,
+                    .Priority = trainPriorities(entry.Key),
+                    .MaxSpeed = 120,
+                    .CurrentSpeed = 120 * GetSpeedAdjustment(entry.Key),
+                    .RecommendedSpeed = 120 * GetStationSpeedFactor(nextStation),
+                    .DistanceToNextTrain = distance,
+                    .SafeDistance = 1000,
+                    .TrackCondition = trackConditions(entry.Value),
+                    .CurrentLoad = GetSampleLoad(DateTime.Now)
+                })
+            Next
+
+            Return states
         End Function
 
         ' 预测维护需求
@@ -1075,10 +1121,11 @@ Namespace WeldaRo
             plan.EmergencyType = emergencyType
             plan.ActivationTime = DateTime.Now
 
-            Dim affectedTrains As List(Of String) = Nothing
+            ' 位于该站或其路线稍后经过该站的列车
+            Dim affectedTrains As List(Of String) = currentTrainPositions.Keys.Where(Function(trainId) currentTrainPositions(trainId) = location OrElse trainRoutes(trainId).IndexOf(location) > trainRoutes(trainId).IndexOf(currentTrainPositions(trainId))).ToList()
             plan.AffectedTrains = affectedTrains
 
-            Dim evacuationRoutes As List(Of EvacuationRoute) = Nothing
+            Dim evacuationRoutes As List(Of EvacuationRoute) = GenerateEvacuationRoutes(location)
             plan.EvacuationRoutes = evacuationRoutes
 
             Return plan
@@ -1087,14 +1134,17 @@ Namespace WeldaRo
         ' 生成疏散路由
         Private Function GenerateEvacuationRoutes(origin As String) As List(Of EvacuationRoute)
             Dim routes As New List(Of EvacuationRoute)
-            Dim safeZones As List(Of String) = Nothing
+            ' The safe zones are the other stations in good condition.
+            Dim safeZones As List(Of String) = trackConditions.Where(Function(condition) condition.Value = 0 AndAlso condition.Key <> origin).Select(Function(condition) condition.Key).ToList()
             Dim routePath As List(Of String) = Nothing
 
             For Each destination As String In safeZones
+                routePath = FindShortestPath(origin, destination, Nothing)
                 If routePath.Count > 0 Then
                     Dim route As New EvacuationRoute() With {
                         .Destination = destination,
-                        .Path = routePath
+                        .Path = routePath,
+                        .EstimatedTime = TimeSpan.FromMinutes(CalculateRouteCost(routePath))
                     }
                     routes.Add(route)
                 End If
@@ -1105,18 +1155,17 @@ Namespace WeldaRo
 
         ' 模拟安全协议
         Private Function EvaluateSafetyProtocol(trainState As Object) As Object
-            Dim action As Object = New Object()
-            Dim actionTypes As Object = Nothing
+            Dim action As Object = New SafetyAction()
 
-            If trainState.Speed > trainState.RecommendedSpeed Then
-                action.ActionType = actionTypes.ReduceSpeed
-                action.ParameterValue = trainState.Speed - trainState.RecommendedSpeed
+            If trainState.CurrentSpeed > trainState.RecommendedSpeed Then
+                action.ActionType = SafetyActionType.ReduceSpeed
+                action.ParameterValue = trainState.CurrentSpeed - trainState.RecommendedSpeed
                 action.ActionRequired = True
             ElseIf trainState.DistanceToNextTrain < trainState.SafeDistance Then
-                action.ActionType = actionTypes.ApplyBrakes
+                action.ActionType = SafetyActionType.ApplyBrakes
                 action.ActionRequired = True
-            ElseIf trainState.TrackCondition = actionTypes Then
-                action.ActionType = actionTypes.EmergencyStop
+            ElseIf trainState.TrackCondition = 2 Then
+                action.ActionType = SafetyActionType.EmergencyStop
                 action.ParameterValue = 0
                 action.ActionRequired = True
             Else
@@ -1131,7 +1180,15 @@ Namespace WeldaRo
             Dim assessment As New SafetyAssessment()
             Dim highRiskTrains As New List(Of TrainRiskAssessment)()
             Dim criticalSegments As New List(Of Object)()
+            Dim states As List(Of TrainState) = GetTrainStates()
+            Dim risks As List(Of TrainRiskAssessment) = states.Select(Function(state) AssessTrainRisk(state)).ToList()
 
+            highRiskTrains.AddRange(risks.Where(Function(risk) risk.RiskLevel > 0.7).OrderByDescending(Function(risk) risk.RiskLevel))
+            criticalSegments.AddRange(trackConditions.Where(Function(condition) condition.Value = 2).Select(Function(condition) CObj(condition.Key)))
+            assessment.HighRiskTrains = highRiskTrains
+            assessment.CriticalSegments = criticalSegments
+            assessment.Recommendations = states.Select(Function(state) EvaluateSafetyProtocol(state)).Where(Function(action) CBool(action.ActionRequired)).ToList()
+            assessment.OverallRiskScore = If(risks.Count > 0, risks.Average(Function(risk) risk.RiskLevel), 0)
             assessment.AssessmentTime = DateTime.Now
             Return assessment
         End Function
@@ -1212,19 +1269,32 @@ Namespace WeldaRo
 
         ' 创建不可篡改的操作记录
         Public Function CreateAuditTrail() As List(Of AuditRecord)
-            Dim blockchain As Object = New Object() ' 模拟的区块链
+            Dim blockchain As Object = New AuditChain() ' 模拟的区块链
             Dim records As New List(Of AuditRecord)()
+            ' Each history entry opens with its time, then ": " and the operation.
+            Dim operations As IEnumerable(Of AuditOperation) = routeChangeHistory.Select(Function(entry, index) New AuditOperation() With {
+                .ID = index + 1,
+                .Timestamp = CDate(entry.Substring(0, entry.IndexOf(": "))),
+                .Type = entry.Substring(entry.IndexOf(": ") + 2),
+                .Operator = "System",
+                .Parameters = ""
+            })
 
-            For Each operation As Object In New Object()
+            For Each operation As Object In operations
                 Dim record As New AuditRecord() With {
                     .OperationID = CStr(operation.ID),
                     .Timestamp = CDate(operation.Timestamp),
                     .OperationType = CStr(operation.Type),
                     .Parameters = CStr(operation.Parameters)
                 }
-                Dim block As Object = New Object()
+                ' Each block is chained to the hash of the block before it.
+                Dim block As Object = New AuditBlock() With {
+                    .PreviousHash = If(records.Count > 0, records.Last().Hash, ""),
+                    .OperationHash = ComputeOperationHash(operation)
+                }
                 block.Hash = block.CalculateHash()
                 blockchain.AddBlock(block)
+                record.Hash = block.Hash
                 records.Add(record)
             Next
 
@@ -1507,6 +1577,55 @@ Namespace WeldaRo
             Public Property BestFitness As Double
         End Class
 
+        Public Class TrainState
+            Public Property TrainID As String
+            Public Property Priority As Integer
+            Public Property CurrentSpeed As Double
+            Public Property MaxSpeed As Double
+            Public Property RecommendedSpeed As Double
+            Public Property DistanceToNextTrain As Double
+            Public Property SafeDistance As Double
+            Public Property TrackCondition As Integer
+            Public Property CurrentLoad As Double
+        End Class
+
+        Public Class SafetyAction
+            Public Property ActionType As SafetyActionType
+            Public Property ParameterValue As Double
+            Public Property ActionRequired As Boolean
+        End Class
+
+        Public Class AuditOperation
+            Public Property ID As Integer
+            Public Property Timestamp As DateTime
+            Public Property Type As String
+            Public Property [Operator] As String
+            Public Property Parameters As String
+        End Class
+
+        ''' <summary>
+        ''' Its Hash is the SHA-256 of the previous block's hash joined to its operation's hash.
+        ''' </summary>
+        Public Class AuditBlock
+            Public Property PreviousHash As String
+            Public Property OperationHash As String
+            Public Property Hash As String
+
+            Public Function CalculateHash() As String
+                Using sha As System.Security.Cryptography.SHA256 = System.Security.Cryptography.SHA256.Create()
+                    Return Convert.ToBase64String(sha.ComputeHash(System.Text.Encoding.UTF8.GetBytes(PreviousHash & OperationHash)))
+                End Using
+            End Function
+        End Class
+
+        Public Class AuditChain
+            Private ReadOnly blocks As New List(Of AuditBlock)
+
+            Public Sub AddBlock(block As AuditBlock)
+                blocks.Add(block)
+            End Sub
+        End Class
+
         Public Class DelayRecord
             Public Property HourOfDay As Integer
             Public Property DayOfWeek As Integer
@@ -1640,6 +1759,12 @@ Namespace WeldaRo
             Reroute = 1
             Hold = 2
             PriorityAdjust = 3
+        End Enum
+
+        Public Enum SafetyActionType As Integer
+            ReduceSpeed = 0
+            ApplyBrakes = 1
+            EmergencyStop = 2
         End Enum
 
         Public Enum EmergencyCategory As Integer
