@@ -1228,9 +1228,19 @@ Namespace WeldaRo
             Dim iterations As Integer = 1000 ' 迭代次数
             Dim candidates As List(Of Object) = Nothing
             Dim fitness As Double
+            Dim rng As New Random()
+            Dim watch As Stopwatch = Stopwatch.StartNew()
 
             For iteration As Integer = 0 To iterations
+                ' 测量：每个中间站在随机数小于 Beta^2 时被经过
+                candidates = New List(Of Object)
+                For Each particle As QuantumParticle In particles
+                    candidates.Add(BuildRoute(Enumerable.Range(0, trackConditions.Count - 2).Select(Function(i) rng.NextDouble() < particle.Beta ^ 2).ToList()))
+                    particle.Measured = True
+                Next
+
                 For Each candidate As Object In candidates
+                    fitness = CalculateRouteFitness(candidate)
                     If fitness > bestFitness Then
                         bestFitness = fitness
                         bestSolution = candidate
@@ -1241,7 +1251,7 @@ Namespace WeldaRo
             Dim result As New QuantumOptimizationResult() With {
                 .BestSolution = bestSolution,
                 .FitnessScore = bestFitness,
-                .OptimizationTime = TimeSpan.FromMilliseconds(iterations * 10)
+                .OptimizationTime = watch.Elapsed
             }
 
             Return result
@@ -1319,11 +1329,29 @@ Namespace WeldaRo
             Dim fitnessHistory As New List(Of Double)()
             Dim fitnessScores As Double() = Nothing
             Dim offspring As List(Of Chromosome) = Nothing
+            Dim bestFitness As Double = Double.MinValue
+            Dim rng As New Random()
 
             For generation As Integer = 0 To generations
+                fitnessScores = population.Select(Function(chromosome) CalculateRouteFitness(chromosome.Genes.ToList())).ToArray()
                 ' 选择优胜者
                 Dim generationBest As Chromosome = population(fitnessScores.ToList().IndexOf(fitnessScores.Max()))
+                If fitnessScores.Max() > bestFitness Then
+                    bestFitness = fitnessScores.Max()
+                    bestChromosome = generationBest
+                End If
                 fitnessHistory.Add(fitnessScores.Average())
+
+                ' 锦标赛选择双亲，单点交叉并变异一个基因
+                offspring = New List(Of Chromosome)
+                For childIndex As Integer = 1 To populationSize - 1
+                    Dim mother As Chromosome = SelectByTournament(population, fitnessScores, rng)
+                    Dim father As Chromosome = SelectByTournament(population, fitnessScores, rng)
+                    Dim cut As Integer = rng.Next(1, Math.Min(mother.Genes.Length, father.Genes.Length))
+                    Dim genes As String() = mother.Genes.Take(cut).Concat(father.Genes.Skip(cut)).ToArray()
+                    genes(rng.Next(genes.Length)) = trackConditions.Keys.ElementAt(rng.Next(trackConditions.Count))
+                    offspring.Add(New Chromosome(genes))
+                Next
 
                 ' 创造下一代
                 Dim nextGeneration As New List(Of Chromosome)
@@ -1343,6 +1371,7 @@ Namespace WeldaRo
 
             Dim result As New GeneticOptimizationResult() With {
                 .BestSolution = bestChromosome.Genes.ToList(),
+                .FinalFitness = bestFitness,
                 .Generations = generations,
                 .FitnessHistory = fitnessHistory
             }
@@ -1350,11 +1379,37 @@ Namespace WeldaRo
             Return result
         End Function
 
+        ' 锦标赛选择：两个随机个体中适应度较高者
+        Private Function SelectByTournament(population As List(Of Chromosome), fitnessScores As Double(), rng As Random) As Chromosome
+            Dim first As Integer = rng.Next(population.Count)
+            Dim second As Integer = rng.Next(population.Count)
+            Return population(If(fitnessScores(first) >= fitnessScores(second), first, second))
+        End Function
+
+        ' 路线适应度：1 / (1 + 成本 + 每对未连接的相邻站 10 + 起终点不符 10)
+        Private Function CalculateRouteFitness(route As List(Of String)) As Double
+            Dim penalty As Double = 0
+            For i As Integer = 0 To route.Count - 2
+                If Not GetConnections(route(i)).Contains(route(i + 1)) Then penalty += 10
+            Next
+            If route.Count = 0 OrElse route.First() <> trackConditions.Keys.First() OrElse route.Last() <> trackConditions.Keys.Last() Then penalty += 10
+            Return 1 / (1 + CalculateRouteCost(route) + penalty)
+        End Function
+
+        ' 由首站、被经过的中间站和末站组成路线
+        Private Function BuildRoute(visits As IList(Of Boolean)) As List(Of String)
+            Dim stations As List(Of String) = trackConditions.Keys.ToList()
+            Dim route As New List(Of String) From {stations.First()}
+            route.AddRange(stations.Skip(1).Take(stations.Count - 2).Where(Function(station, i) visits(i)))
+            route.Add(stations.Last())
+            Return route
+        End Function
+
         ' 初始化遗传种群
         Private Function InitializePopulation(populationSize As Integer) As List(Of Chromosome)
             Dim population As New List(Of Chromosome)()
             Dim rng As New Random()
-            Dim stations As List(Of String) = Nothing
+            Dim stations As List(Of String) = trackConditions.Keys.ToList()
 
             For i As Integer = 0 To populationSize - 1
                 ' 创建随机路线列表
@@ -1375,13 +1430,15 @@ Namespace WeldaRo
         Public Function RunParticleSwarmOptimization(particleCount As Integer, iterations As Integer) As SwarmOptimizationResult
             Dim swarm As New List(Of Particle)()
             Dim globalBest As Particle = Nothing
-            Dim dimensions As Integer
+            Dim dimensions As Integer = trackConditions.Count - 2 ' 中间站数量
+            Dim convergenceHistory As New List(Of Double)()
+            Dim rng As New Random()
             Dim searchSpace As New Tuple(Of Double, Double)(0, 1) ' 搜索空间范围
 
             ' 初始化粒子
             For i As Integer = 0 To particleCount - 1
                 Dim position As Double() = InitializeParticlePosition(dimensions, searchSpace)
-                Dim velocity As Double() = Nothing ' 速度数组
+                Dim velocity As Double() = New Double(dimensions - 1) {} ' 速度数组
                 ' BestPosition is a clone, so later writes to Position leave the recorded best
                 ' unchanged.
                 Dim newParticle As New Particle() With {
@@ -1397,6 +1454,8 @@ Namespace WeldaRo
             Dim fitness As Double
             For iteration As Integer = 0 To iterations
                 For Each member As Particle In swarm
+                    ' 位置值不小于0.5的中间站被经过
+                    fitness = CalculateRouteFitness(BuildRoute(member.Position.Select(Function(value) value >= 0.5).ToList()))
                     ' 更新最佳位置
                     If fitness > member.BestFitness Then
                         member.BestFitness = fitness
@@ -1415,18 +1474,28 @@ Namespace WeldaRo
                         }
                     End If
                 Next
+
+                ' 按惯性、个体最佳和全局最佳移动粒子，位置保持在0-1之间
+                For Each member As Particle In swarm
+                    For i As Integer = 0 To dimensions - 1
+                        member.Velocity(i) = 0.7 * member.Velocity(i) + 1.5 * rng.NextDouble() * (member.BestPosition(i) - member.Position(i)) + 1.5 * rng.NextDouble() * (globalBest.Position(i) - member.Position(i))
+                        member.Position(i) = Math.Max(0, Math.Min(1, member.Position(i) + member.Velocity(i)))
+                    Next
+                Next
+                convergenceHistory.Add(globalBest.BestFitness)
             Next
 
             Return New SwarmOptimizationResult() With {
                 .OptimalSolution = globalBest.Position,
                 .BestFitness = globalBest.BestFitness,
-                .ConvergenceHistory = New List(Of Double) ' 简化实现
+                .ConvergenceHistory = convergenceHistory
             }
         End Function
 
         ' 在搜索空间内均匀分配粒子位置
         Private Function InitializeParticlePosition(dimensions As Integer, range As Tuple(Of Double, Double)) As Double()
-            Dim rng As New Random()
+            ' Seeded from a new Guid, so particles made within one clock tick get their own positions.
+            Dim rng As New Random(Guid.NewGuid().GetHashCode())
             Dim position As Double() = New Double(dimensions - 1) {}
 
             For i As Integer = 0 To dimensions - 1
