@@ -974,9 +974,11 @@ Namespace WeldaRo
             Dim route As List(Of String) = trainRoutes(trainId)
             Dim historicalData As New List(Of Object)
             Dim startTime As DateTime = DateTime.Now.Date.AddDays(-7)
+            Dim totalDelay As Double = 0
             For hourOffset As Integer = 0 To 7 * 24 - 1
-                Dim average As Double = If(historicalData.Count > 0, historicalData.Average(Function(item) CDbl(item.DelayMinutes)), 0)
-                historicalData.Add(CreateDelayRecord(route(hourOffset Mod route.Count), startTime.AddHours(hourOffset), average))
+                Dim record As DelayRecord = CreateDelayRecord(route(hourOffset Mod route.Count), startTime.AddHours(hourOffset), If(hourOffset > 0, totalDelay / hourOffset, 0))
+                totalDelay += record.DelayMinutes
+                historicalData.Add(record)
             Next
             Dim trainingData As List(Of Double()) = ConvertTrainingData(historicalData)
             Dim targets As Double() = historicalData.Select(Function(record) CDbl(record.DelayMinutes)).ToArray()
@@ -1336,8 +1338,9 @@ Namespace WeldaRo
                 fitnessScores = population.Select(Function(chromosome) CalculateRouteFitness(chromosome.Genes.ToList())).ToArray()
                 ' 选择优胜者
                 Dim generationBest As Chromosome = population(fitnessScores.ToList().IndexOf(fitnessScores.Max()))
-                If fitnessScores.Max() > bestFitness Then
-                    bestFitness = fitnessScores.Max()
+                Dim generationBestFitness As Double = fitnessScores.Max()
+                If generationBestFitness > bestFitness Then
+                    bestFitness = generationBestFitness
                     bestChromosome = generationBest
                 End If
                 fitnessHistory.Add(fitnessScores.Average())
