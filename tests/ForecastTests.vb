@@ -2,14 +2,16 @@ Imports Xunit
 
 Public Class ForecastTests
     <Fact>
-    Public Sub ForecastLoadGivesHourlyVaryingLoads()
+    Public Sub ForecastLoadFollowsTheDailyPeaksFromTheCurrentHour()
         Dim before = DateTime.Now
         Dim forecasts = SmartTrainManagerTests.Seeded().ForecastLoad(24)
         Assert.Equal(24, forecasts.Count)
         Assert.InRange(forecasts(0).TimeSlot, before.AddHours(1), DateTime.Now.AddHours(1))
         Assert.All(Enumerable.Range(1, 23), Sub(i) Assert.Equal(3600, (forecasts(i).TimeSlot - forecasts(i - 1).TimeSlot).TotalSeconds, 1))
         Assert.All(forecasts, Sub(item) Assert.InRange(item.PredictedLoad, 0, 100))
-        Assert.True(forecasts.Select(Function(item) item.PredictedLoad).Distinct().Count() > 5)
+        Dim loadAt = Function(hour As Integer) forecasts.Single(Function(item) item.TimeSlot.Hour = hour).PredictedLoad
+        Assert.True(loadAt(8) > loadAt(3))
+        Assert.True(loadAt(18) > loadAt(13))
     End Sub
 
     <Fact>

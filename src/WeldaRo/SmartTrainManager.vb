@@ -1078,7 +1078,7 @@ Namespace WeldaRo
             ' 使用训练数据预测未来时间点
             Dim forecasts As New List(Of LoadForecast)()
 
-            Dim predictedValues As Double() = DirectCast(model.PredictSequence(normalizedLoad.Take(historyLength).ToArray(), 24), Double())
+            Dim predictedValues As Double() = DirectCast(model.PredictSequence(normalizedLoad.Skip(30 * 24 + DateTime.Now.Hour + 1 - historyLength).Take(historyLength).ToArray(), 24), Double())
 
             For i As Integer = 0 To predictedValues.Length - 1
                 Dim forecast As New LoadForecast() With {
