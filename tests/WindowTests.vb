@@ -16,10 +16,11 @@ Public Class WindowTests
             window.Show()
             Dim grid = Find(Of DataGridView)(window, "GridView")
             grid.Rows.Add("x", Nothing, "駅")
+            grid.Rows.Add("5"" rail")
             Dim path = IO.Path.GetTempFileName()
             Dim save = GetType(Yb6q9.q2EH).GetMethod("SaveGridToCsv", BindingFlags.NonPublic Or BindingFlags.Instance)
             Assert.True(CBool(save.Invoke(window, New Object() {grid, path})))
-            Dim expected = """Column1"",""Column2"",""Column3""" & vbCrLf & """x"","""",""駅""" & vbCrLf
+            Dim expected = """Column1"",""Column2"",""Column3""" & vbCrLf & """x"","""",""駅""" & vbCrLf & """5"""" rail"","""",""""" & vbCrLf
             Assert.Equal(ShiftJis.GetBytes(expected), IO.File.ReadAllBytes(path))
         End Using
     End Sub

@@ -69,8 +69,8 @@ Partial Public Class q2EH
                     End If
                     i = False
                     ' Wrapping every field in quotes keeps a comma inside a value within the same
-                    ' field.
-                    field = """" & field & """"
+                    ' field, and a quote inside a value is doubled so it does not end the field.
+                    field = """" & field.Replace("""", """""") & """"
                     sw.Write(field)
 
                 Next
@@ -358,6 +358,8 @@ Partial Public Class q2EH
         If e.Column = 19 And e.Row = 6 Then
             e.Graphics.FillRectangle(buro2, e.CellBounds)
         End If
+        buro2.Dispose()
+        buro3.Dispose()
     End Sub
     ''' <summary>
     ''' Re-applies TopMost when a child window closes, but only if the user had turned it on. If
