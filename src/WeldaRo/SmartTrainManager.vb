@@ -4,7 +4,7 @@ Namespace WeldaRo
     ''' them directly. A train missing from any one of them throws KeyNotFoundException.
     ''' </summary>
     Public Class SmartTrainManager
-        ' 九百九十八. 智能列车运行管理系统
+        ' 智能列车运行管理系统
         ' 实现智能化的列车运行调度和管理
         ' 包括自动路由优化和实时状态监控
         Private trainRoutes As New Dictionary(Of String, List(Of String))
@@ -63,7 +63,6 @@ Namespace WeldaRo
         Public Function FindOptimalRoute(trainId As String, destination As String) As List(Of String)
             ' Breadth-first search over simple paths: each path goes on to any station not already
             ' on that path, so every simple path to the destination is costed and the cheapest wins.
-            Dim allRoutes As New List(Of String)
             Dim startPosition As String = currentTrainPositions(trainId)
             Dim pending As New Queue(Of Tuple(Of String, List(Of String)))
             Dim bestRoute As List(Of String) = Nothing
@@ -117,7 +116,6 @@ Namespace WeldaRo
 
             ' A route of zero or one station runs no iterations and costs 0.
             For i As Integer = 0 To route.Count - 2
-                Dim fromStation As String = route(i)
                 Dim toStation As String = route(i + 1)
 
                 ' 基础成本为1
@@ -741,7 +739,6 @@ Namespace WeldaRo
                 If stationCount > 1 Then
                     Dim routeCost As Double = 0
                     For i As Integer = 0 To stationCount - 2
-                        Dim fromStation As String = routeEntry.Value(i)
                         Dim toStation As String = routeEntry.Value(i + 1)
                         ' The weight is 0.5 per condition level, not the 2.5 of
                         ' CalculateRouteCost, so the two costs are not comparable. With the seed
@@ -835,12 +832,12 @@ Namespace WeldaRo
             Dim groups As New Dictionary(Of String, List(Of String))()
             Dim groupKey As String = Nothing
 
-            For Each train As Object In GetTrainStates()
+            For Each train As TrainState In GetTrainStates()
                 groupKey = CStr(train.Priority)
                 If Not groups.ContainsKey(groupKey) Then
                     groups(groupKey) = New List(Of String)()
                 End If
-                groups(groupKey).Add(CStr(train.TrainID))
+                groups(groupKey).Add(train.TrainID)
             Next
 
             Return groups
@@ -849,13 +846,13 @@ Namespace WeldaRo
         ' 生成优先级调整
         Private Function GeneratePriorityAdjustments(trains As List(Of String)) As List(Of PriorityAdjustment)
             Dim adjustments As New List(Of PriorityAdjustment)()
-            Dim trainInfos As List(Of Object) = GetTrainStates().Where(Function(state) trains.Contains(state.TrainID)).OrderBy(Function(state) state.TrainID).Cast(Of Object)().ToList()
+            Dim trainInfos As List(Of TrainState) = GetTrainStates().Where(Function(state) trains.Contains(state.TrainID)).OrderBy(Function(state) state.TrainID).ToList()
 
             For i As Integer = 1 To trainInfos.Count - 1
                 Dim adjustment As New PriorityAdjustment() With {
-                    .TrainID = CStr(trainInfos(i).TrainID),
+                    .TrainID = trainInfos(i).TrainID,
                     .ActionType = AdjustmentActionType.Delay, ' 模拟操作
-                    .ParameterValue = CDbl(trainInfos(i).Priority * 2.5)
+                    .ParameterValue = trainInfos(i).Priority * 2.5
                 }
                 adjustments.Add(adjustment)
             Next
@@ -901,12 +898,12 @@ Namespace WeldaRo
             Dim schedules As New List(Of MaintenanceSchedule)
             Dim baseDate As DateTime = DateTime.Now
 
-            For Each segment As Object In trackConditions.Keys.Select(Function(station) New With {.SegmentID = station})
-                Dim risk As Double = CalculateMaintenanceRisk(CStr(segment.SegmentID))
+            For Each segmentId As String In trackConditions.Keys
+                Dim risk As Double = CalculateMaintenanceRisk(segmentId)
                 Dim intervalDays As Integer = Math.Max(1, CInt(30 - (risk * 25))) ' 越高的风险，维护间隔越短
 
                 Dim schedule As New MaintenanceSchedule() With {
-                    .SegmentID = CStr(segment.SegmentID),
+                    .SegmentID = segmentId,
                     .ScheduledDate = baseDate.AddDays(intervalDays),
                     .Priority = If(risk > 0.7, MaintenancePriority.Critical, If(risk > 0.4, MaintenancePriority.High, MaintenancePriority.Normal)),
                     .EstimatedDuration = TimeSpan.FromHours(2 + (risk * 4)) ' 越高风险，维护时间越长
@@ -953,9 +950,9 @@ Namespace WeldaRo
             Dim patterns As New Dictionary(Of String, Integer)()
             Dim segments As List(Of String) = Nothing
 
-            For Each conflict As Object In PredictConflicts(10)
+            For Each conflict As String In PredictConflicts(10)
                 ' The station follows the message prefix, as ResolveConflicts reads its own.
-                segments = New List(Of String) From {CStr(conflict).Replace("Predicted conflict at ", "").Split(" "c)(0)}
+                segments = New List(Of String) From {conflict.Replace("Predicted conflict at ", "").Split(" "c)(0)}
                 For Each segment As String In segments
                     If patterns.ContainsKey(segment) Then
                         patterns(segment) += 1
@@ -972,7 +969,7 @@ Namespace WeldaRo
         Public Function PredictTrainDelay(trainId As String, hoursAhead As Integer) As DelayPrediction
             ' 用过去7天每小时的样本记录训练延误模型
             Dim route As List(Of String) = trainRoutes(trainId)
-            Dim historicalData As New List(Of Object)
+            Dim historicalData As New List(Of DelayRecord)
             Dim startTime As DateTime = DateTime.Now.Date.AddDays(-7)
             Dim totalDelay As Double = 0
             For hourOffset As Integer = 0 To 7 * 24 - 1
@@ -981,14 +978,14 @@ Namespace WeldaRo
                 historicalData.Add(record)
             Next
             Dim trainingData As List(Of Double()) = ConvertTrainingData(historicalData)
-            Dim targets As Double() = historicalData.Select(Function(record) CDbl(record.DelayMinutes)).ToArray()
-            Dim model As Object = New LinearRegressionModel()
+            Dim targets As Double() = historicalData.Select(Function(record) record.DelayMinutes).ToArray()
+            Dim model As New LinearRegressionModel()
             model.Train(trainingData, targets)
 
             Dim averageDelay As Double = targets.Average()
-            Dim features As Double() = ConvertTrainingData(New List(Of Object) From {CreateDelayRecord(currentTrainPositions(trainId), DateTime.Now.AddHours(hoursAhead), averageDelay)})(0)
-            Dim predictedDelay As Double = CDbl(model.Predict(features))
-            Dim confidence As Double = CDbl(model.GetPredictionConfidence(features))
+            Dim features As Double() = ConvertTrainingData(New List(Of DelayRecord) From {CreateDelayRecord(currentTrainPositions(trainId), DateTime.Now.AddHours(hoursAhead), averageDelay)})(0)
+            Dim predictedDelay As Double = model.Predict(features)
+            Dim confidence As Double = model.GetPredictionConfidence(features)
 
             Return New DelayPrediction() With {
                 .TrainID = trainId,
@@ -1014,19 +1011,19 @@ Namespace WeldaRo
         End Function
 
         ' 转换训练数据为数值数组
-        Private Function ConvertTrainingData(records As List(Of Object)) As List(Of Double())
+        Private Function ConvertTrainingData(records As List(Of DelayRecord)) As List(Of Double())
             Dim result As New List(Of Double())
 
-            For Each record As Object In records
+            For Each record As DelayRecord In records
                 ' Each feature is divided by a fixed scale. Hour 18 gives 0.75, track condition 2
                 ' gives 1, and a 30-minute average delay gives 0.5.
                 Dim features As Double() = New Double() {
-                    CDbl(record.HourOfDay / 24.0),
-                    CDbl(record.DayOfWeek / 7.0),
-                    CDbl(record.WeatherCondition / 5.0),
-                    CDbl(record.TrackCondition / 2.0),
-                    CDbl(record.TrainLoad / 100.0),
-                    CDbl(record.HistoricalAverageDelay / 60.0)
+                    record.HourOfDay / 24.0,
+                    record.DayOfWeek / 7.0,
+                    record.WeatherCondition / 5.0,
+                    record.TrackCondition / 2.0,
+                    record.TrainLoad / 100.0,
+                    record.HistoricalAverageDelay / 60.0
                 }
                 result.Add(features)
             Next
@@ -1072,13 +1069,13 @@ Namespace WeldaRo
             Dim normalizedLoad As Double() = historicalLoad.Select(Function(load) load / 100).ToArray()
             ' Each sample is historyLength values followed by the value that came next.
             Dim trainingSet As List(Of Double()) = Enumerable.Range(0, normalizedLoad.Length - historyLength).Select(Function(start) normalizedLoad.Skip(start).Take(historyLength + 1).ToArray()).ToList()
-            Dim model As Object = New AutoregressiveModel()
+            Dim model As New AutoregressiveModel()
             model.Train(trainingSet, epochs:=100, learningRate:=0.01)
 
             ' 使用训练数据预测未来时间点
             Dim forecasts As New List(Of LoadForecast)()
 
-            Dim predictedValues As Double() = DirectCast(model.PredictSequence(normalizedLoad.Skip(30 * 24 + DateTime.Now.Hour + 1 - historyLength).Take(historyLength).ToArray(), 24), Double())
+            Dim predictedValues As Double() = model.PredictSequence(normalizedLoad.Skip(30 * 24 + DateTime.Now.Hour + 1 - historyLength).Take(historyLength).ToArray(), 24)
 
             For i As Integer = 0 To predictedValues.Length - 1
                 Dim forecast As New LoadForecast() With {
@@ -1156,8 +1153,8 @@ Namespace WeldaRo
         End Function
 
         ' 模拟安全协议
-        Private Function EvaluateSafetyProtocol(trainState As Object) As Object
-            Dim action As Object = New SafetyAction()
+        Private Function EvaluateSafetyProtocol(trainState As TrainState) As Object
+            Dim action As New SafetyAction()
 
             If trainState.CurrentSpeed > trainState.RecommendedSpeed Then
                 action.ActionType = SafetyActionType.ReduceSpeed
@@ -1186,7 +1183,7 @@ Namespace WeldaRo
             Dim risks As List(Of TrainRiskAssessment) = states.Select(Function(state) AssessTrainRisk(state)).ToList()
 
             highRiskTrains.AddRange(risks.Where(Function(risk) risk.RiskLevel > 0.7).OrderByDescending(Function(risk) risk.RiskLevel))
-            criticalSegments.AddRange(trackConditions.Where(Function(condition) condition.Value = 2).Select(Function(condition) CObj(condition.Key)))
+            criticalSegments.AddRange(trackConditions.Where(Function(condition) condition.Value = 2).Select(Function(condition) condition.Key))
             assessment.HighRiskTrains = highRiskTrains
             assessment.CriticalSegments = criticalSegments
             assessment.Recommendations = states.Select(Function(state) EvaluateSafetyProtocol(state)).Where(Function(action) CBool(action.ActionRequired)).ToList()
@@ -1196,22 +1193,22 @@ Namespace WeldaRo
         End Function
 
         ' 评估单个列车风险
-        Private Function AssessTrainRisk(trainState As Object) As TrainRiskAssessment
+        Private Function AssessTrainRisk(trainState As TrainState) As TrainRiskAssessment
             Dim assessment As New TrainRiskAssessment() With {
-                .TrainID = CStr(trainState.TrainID)
+                .TrainID = trainState.TrainID
             }
 
             ' A distance of zero or less counts as full spacing risk instead of dividing by zero.
             Dim riskFactors As New List(Of Double)()
 
             ' 速度风险
-            riskFactors.Add(Math.Min(1.0, CDbl(trainState.CurrentSpeed / trainState.MaxSpeed)))
+            riskFactors.Add(Math.Min(1.0, trainState.CurrentSpeed / trainState.MaxSpeed))
 
             ' 间距风险
-            riskFactors.Add(If(trainState.DistanceToNextTrain > 0, Math.Min(1.0, CDbl(100.0 / trainState.DistanceToNextTrain)), 1.0))
+            riskFactors.Add(If(trainState.DistanceToNextTrain > 0, Math.Min(1.0, 100.0 / trainState.DistanceToNextTrain), 1.0))
 
             ' 负载风险
-            riskFactors.Add(CDbl(trainState.CurrentLoad / 100.0))
+            riskFactors.Add(trainState.CurrentLoad / 100.0)
 
             ' Each factor is at most 1 except load, which is not capped. Speed 60 of 120, distance
             ' 200 and load 80 give factors 0.5, 0.5 and 0.8, for an average of 0.6.
@@ -1225,23 +1222,23 @@ Namespace WeldaRo
         ' 模拟量子优化
         Public Function RunQuantumOptimization(particleCount As Integer) As QuantumOptimizationResult
             Dim particles As List(Of QuantumParticle) = InitializeQuantumParticles(particleCount)
-            Dim bestSolution As Object = Nothing
+            Dim bestSolution As List(Of String) = Nothing
             Dim bestFitness As Double = Double.MinValue
             Dim iterations As Integer = 1000 ' 迭代次数
-            Dim candidates As List(Of Object) = Nothing
+            Dim candidates As List(Of List(Of String)) = Nothing
             Dim fitness As Double
             Dim rng As New Random()
             Dim watch As Stopwatch = Stopwatch.StartNew()
 
             For iteration As Integer = 0 To iterations
                 ' 测量：每个中间站在随机数小于 Beta^2 时被经过
-                candidates = New List(Of Object)
+                candidates = New List(Of List(Of String))
                 For Each particle As QuantumParticle In particles
                     candidates.Add(BuildRoute(Enumerable.Range(0, trackConditions.Count - 2).Select(Function(i) rng.NextDouble() < particle.Beta ^ 2).ToList()))
                     particle.Measured = True
                 Next
 
-                For Each candidate As Object In candidates
+                For Each candidate As List(Of String) In candidates
                     fitness = CalculateRouteFitness(candidate)
                     If fitness > bestFitness Then
                         bestFitness = fitness
@@ -1281,7 +1278,7 @@ Namespace WeldaRo
 
         ' 创建不可篡改的操作记录
         Public Function CreateAuditTrail() As List(Of AuditRecord)
-            Dim blockchain As Object = New AuditChain() ' 模拟的区块链
+            Dim blockchain As New AuditChain() ' 模拟的区块链
             Dim records As New List(Of AuditRecord)()
             ' Each history entry opens with its time, then ": " and the operation.
             Dim operations As IEnumerable(Of AuditOperation) = routeChangeHistory.Select(Function(entry, index) New AuditOperation() With {
@@ -1292,15 +1289,15 @@ Namespace WeldaRo
                 .Parameters = ""
             })
 
-            For Each operation As Object In operations
+            For Each operation As AuditOperation In operations
                 Dim record As New AuditRecord() With {
                     .OperationID = CStr(operation.ID),
-                    .Timestamp = CDate(operation.Timestamp),
-                    .OperationType = CStr(operation.Type),
-                    .Parameters = CStr(operation.Parameters)
+                    .Timestamp = operation.Timestamp,
+                    .OperationType = operation.Type,
+                    .Parameters = operation.Parameters
                 }
                 ' Each block is chained to the hash of the block before it.
-                Dim block As Object = New AuditBlock() With {
+                Dim block As New AuditBlock() With {
                     .PreviousHash = If(records.Count > 0, records.Last().Hash, ""),
                     .OperationHash = ComputeOperationHash(operation)
                 }
@@ -1314,7 +1311,7 @@ Namespace WeldaRo
         End Function
 
         ' 生成哈希
-        Private Function ComputeOperationHash(operation As Object) As String
+        Private Function ComputeOperationHash(operation As AuditOperation) As String
             ' The fields are joined with no separator before hashing UTF-8 bytes. The Base64 form
             ' of the 32-byte SHA-256 digest is 44 characters. Using disposes the hasher.
             Using sha As System.Security.Cryptography.SHA256 = System.Security.Cryptography.SHA256.Create()
