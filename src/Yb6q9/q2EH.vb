@@ -7,7 +7,7 @@ Namespace Yb6q9
 Partial Public Class q2EH
     Inherits System.Windows.Forms.Form
 
-    Private Saizenmen As Boolean
+    Private alwaysOnTop As Boolean
 
     ''' <summary>
     ''' Returns whatever WriteCsv reports; an exception raised here is shown in a message box and
@@ -61,13 +61,12 @@ Partial Public Class q2EH
             For Each aryStr As String() In rows
                 ' Set to False after the first field, so the comma goes only between fields. For
                 ' example, {"A","B"} is written as "A","B" followed by a line break.
-                Dim i As Boolean = True
-                Dim henki As String = ""
+                Dim firstField As Boolean = True
                 For Each field As String In aryStr
-                    If i = False Then
+                    If firstField = False Then
                         sw.Write(",")
                     End If
-                    i = False
+                    firstField = False
                     ' Wrapping every field in quotes keeps a comma inside a value within the same
                     ' field, and a quote inside a value is doubled so it does not end the field.
                     field = """" & field.Replace("""", """""") & """"
@@ -363,21 +362,20 @@ Partial Public Class q2EH
     End Sub
     ''' <summary>
     ''' Re-applies TopMost when a child window closes, but only if the user had turned it on. If
-    ''' Saizenmen is False, the current TopMost value is left unchanged.
+    ''' alwaysOnTop is False, the current TopMost value is left unchanged.
     ''' </summary>
     Private Sub ChildForm_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
-        Dim indate As New Form
-        If Saizenmen = True Then Me.TopMost = True '親フォームを最前面に
+        If alwaysOnTop = True Then Me.TopMost = True '親フォームを最前面に
     End Sub
     ''' <summary>
-    ''' Flips the window's always-on-top state and records the result in Saizenmen, which the
+    ''' Flips the window's always-on-top state and records the result in alwaysOnTop, which the
     ''' child-close handler uses to restore it.
     ''' </summary>
     Private Sub TopMostToggle_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         '現在の状態を反対にする
         Me.TopMost = Not Me.TopMost 'TopMostの設定
-        ' Saizenmen always ends equal to the new TopMost value.
-        If Me.TopMost = True Then Saizenmen = True Else Saizenmen = False
+        ' alwaysOnTop always ends equal to the new TopMost value.
+        If Me.TopMost = True Then alwaysOnTop = True Else alwaysOnTop = False
     End Sub
     ''' <summary>
     ''' Asks for a file name and saves the grid there as CSV.
@@ -398,7 +396,6 @@ Partial Public Class q2EH
         note.Show()
     End Sub
     Private Sub NoOpHandler1(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim indate As String
     End Sub
     Private Sub NoOpHandler2(ByVal sender As Object, ByVal e As System.EventArgs)
 
