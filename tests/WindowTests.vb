@@ -75,8 +75,8 @@ Public Class WindowTests
         Using note = DirectCast(Activator.CreateInstance(GetType(Yb6q9.q2EH).Assembly.GetType("WeldaRo.Sf71W")), Form)
             note.Show()
             Dim path = IO.Path.GetTempFileName()
-            Find(Of TextBox)(note, "texflawo").Text = path
-            Find(Of RichTextBox)(note, "Cittextlarb").Text = "運行メモ"
+            Find(Of TextBox)(note, "FilePathBox").Text = path
+            Find(Of RichTextBox)(note, "NoteTextBox").Text = "運行メモ"
             Find(Of Button)(note, "btnsave").PerformClick()
             Assert.Equal(ShiftJis.GetBytes("運行メモ"), IO.File.ReadAllBytes(path))
             Assert.True(note.Visible)

@@ -21,19 +21,19 @@ Partial Class Sf71W
     'NOTE: The following procedure is required by the Windows Form Designer
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.texflawo = New System.Windows.Forms.TextBox()
-        Me.Cittextlarb = New System.Windows.Forms.RichTextBox()
+        Me.FilePathBox = New System.Windows.Forms.TextBox()
+        Me.NoteTextBox = New System.Windows.Forms.RichTextBox()
         Me.btnsave = New System.Windows.Forms.Button()
         Me.SuspendLayout()
         '
-        'texflawo
+        'FilePathBox
         '
-        Me.texflawo.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.FilePathBox.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.texflawo.Location = New System.Drawing.Point(12, 12)
-        Me.texflawo.Name = "texflawo"
-        Me.texflawo.Size = New System.Drawing.Size(262, 19)
-        Me.texflawo.TabIndex = 0
+        Me.FilePathBox.Location = New System.Drawing.Point(12, 12)
+        Me.FilePathBox.Name = "FilePathBox"
+        Me.FilePathBox.Size = New System.Drawing.Size(262, 19)
+        Me.FilePathBox.TabIndex = 0
         '
         'btnsave
         '
@@ -44,25 +44,25 @@ Partial Class Sf71W
         Me.btnsave.TabIndex = 1
         Me.btnsave.Text = "Save"
         '
-        'Cittextlarb
+        'NoteTextBox
         '
-        Me.Cittextlarb.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.NoteTextBox.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.Cittextlarb.Location = New System.Drawing.Point(12, 41)
-        Me.Cittextlarb.Name = "Cittextlarb"
-        Me.Cittextlarb.Size = New System.Drawing.Size(343, 240)
-        Me.Cittextlarb.TabIndex = 2
-        Me.Cittextlarb.Text = ""
+        Me.NoteTextBox.Location = New System.Drawing.Point(12, 41)
+        Me.NoteTextBox.Name = "NoteTextBox"
+        Me.NoteTextBox.Size = New System.Drawing.Size(343, 240)
+        Me.NoteTextBox.TabIndex = 2
+        Me.NoteTextBox.Text = ""
         '
         'Sf71W
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(367, 293)
-        Me.Controls.Add(Me.Cittextlarb)
+        Me.Controls.Add(Me.NoteTextBox)
         Me.Controls.Add(Me.btnsave)
-        Me.Controls.Add(Me.texflawo)
+        Me.Controls.Add(Me.FilePathBox)
         Me.Name = "Sf71W"
         Me.Text = "Sf71W"
         Me.ResumeLayout(False)
@@ -70,8 +70,8 @@ Partial Class Sf71W
 
     End Sub
 
-    Friend WithEvents texflawo As System.Windows.Forms.TextBox
-    Friend WithEvents Cittextlarb As System.Windows.Forms.RichTextBox
+    Friend WithEvents FilePathBox As System.Windows.Forms.TextBox
+    Friend WithEvents NoteTextBox As System.Windows.Forms.RichTextBox
     Friend WithEvents btnsave As System.Windows.Forms.Button
 End Class
 End Namespace
