@@ -104,261 +104,261 @@ Partial Public Class q2EH
     ''' </summary>
     Private Sub LayoutPanel_CellPaint(ByVal sender As Object, ByVal e As System.Windows.Forms.TableLayoutCellPaintEventArgs)
         ' RGB 50,50,50 is the darker shade, used for header rows and the right part of rows 5–6.
-        Dim buro2 As New SolidBrush(Color.FromArgb(50, 50, 50)) '標準
+        Dim darkerBrush As New SolidBrush(Color.FromArgb(50, 50, 50)) '標準
 
         'ヘッダー
         If e.Column = 0 And e.Row = 0 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 1 And e.Row = 0 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 2 And e.Row = 0 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 3 And e.Row = 0 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 4 And e.Row = 0 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 5 And e.Row = 0 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 6 And e.Row = 0 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 7 And e.Row = 0 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 8 And e.Row = 0 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 9 And e.Row = 0 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 10 And e.Row = 0 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 11 And e.Row = 0 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 12 And e.Row = 0 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 13 And e.Row = 0 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 14 And e.Row = 0 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 15 And e.Row = 0 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 16 And e.Row = 0 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 0 And e.Row = 1 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 1 And e.Row = 1 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 2 And e.Row = 1 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 3 And e.Row = 1 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 4 And e.Row = 1 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 5 And e.Row = 1 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 6 And e.Row = 1 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 7 And e.Row = 1 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 8 And e.Row = 1 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 9 And e.Row = 1 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 10 And e.Row = 1 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 11 And e.Row = 1 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 12 And e.Row = 1 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 13 And e.Row = 1 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 14 And e.Row = 1 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 15 And e.Row = 1 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 16 And e.Row = 1 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 17 And e.Row = 1 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 18 And e.Row = 1 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 19 And e.Row = 1 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 20 And e.Row = 1 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
 
         ' RGB 64,64,64 is slightly lighter. It is used for column 20 in rows 3–5 and for columns
         ' 0–5 in rows 5–6.
-        Dim buro3 As New SolidBrush(Color.FromArgb(64, 64, 64)) '標準
+        Dim lighterBrush As New SolidBrush(Color.FromArgb(64, 64, 64)) '標準
         '備考
         If e.Column = 20 And e.Row = 3 Then
-            e.Graphics.FillRectangle(buro3, e.CellBounds)
+            e.Graphics.FillRectangle(lighterBrush, e.CellBounds)
         End If
         If e.Column = 20 And e.Row = 4 Then
-            e.Graphics.FillRectangle(buro3, e.CellBounds)
+            e.Graphics.FillRectangle(lighterBrush, e.CellBounds)
         End If
         If e.Column = 20 And e.Row = 5 Then
-            e.Graphics.FillRectangle(buro3, e.CellBounds)
+            e.Graphics.FillRectangle(lighterBrush, e.CellBounds)
         End If
 
 
         '下入力切り替え'すっけセル
         If e.Column = 0 And e.Row = 5 Then
-            e.Graphics.FillRectangle(buro3, e.CellBounds)
+            e.Graphics.FillRectangle(lighterBrush, e.CellBounds)
         End If
         If e.Column = 1 And e.Row = 5 Then
-            e.Graphics.FillRectangle(buro3, e.CellBounds)
+            e.Graphics.FillRectangle(lighterBrush, e.CellBounds)
         End If
         If e.Column = 2 And e.Row = 5 Then
-            e.Graphics.FillRectangle(buro3, e.CellBounds)
+            e.Graphics.FillRectangle(lighterBrush, e.CellBounds)
         End If
         If e.Column = 3 And e.Row = 5 Then
-            e.Graphics.FillRectangle(buro3, e.CellBounds)
+            e.Graphics.FillRectangle(lighterBrush, e.CellBounds)
         End If
         If e.Column = 4 And e.Row = 5 Then
-            e.Graphics.FillRectangle(buro3, e.CellBounds)
+            e.Graphics.FillRectangle(lighterBrush, e.CellBounds)
         End If
         If e.Column = 5 And e.Row = 5 Then
-            e.Graphics.FillRectangle(buro3, e.CellBounds)
+            e.Graphics.FillRectangle(lighterBrush, e.CellBounds)
         End If
 
         If e.Column = 0 And e.Row = 6 Then
-            e.Graphics.FillRectangle(buro3, e.CellBounds)
+            e.Graphics.FillRectangle(lighterBrush, e.CellBounds)
         End If
         If e.Column = 1 And e.Row = 6 Then
-            e.Graphics.FillRectangle(buro3, e.CellBounds)
+            e.Graphics.FillRectangle(lighterBrush, e.CellBounds)
         End If
         If e.Column = 2 And e.Row = 6 Then
-            e.Graphics.FillRectangle(buro3, e.CellBounds)
+            e.Graphics.FillRectangle(lighterBrush, e.CellBounds)
         End If
         If e.Column = 3 And e.Row = 6 Then
-            e.Graphics.FillRectangle(buro3, e.CellBounds)
+            e.Graphics.FillRectangle(lighterBrush, e.CellBounds)
         End If
         If e.Column = 4 And e.Row = 6 Then
-            e.Graphics.FillRectangle(buro3, e.CellBounds)
+            e.Graphics.FillRectangle(lighterBrush, e.CellBounds)
         End If
         If e.Column = 5 And e.Row = 6 Then
-            e.Graphics.FillRectangle(buro3, e.CellBounds)
+            e.Graphics.FillRectangle(lighterBrush, e.CellBounds)
         End If
         '下入力切り替え
 
         If e.Column = 6 And e.Row = 5 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 8 And e.Row = 5 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 9 And e.Row = 5 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 10 And e.Row = 5 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 11 And e.Row = 5 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 12 And e.Row = 5 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 13 And e.Row = 5 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 14 And e.Row = 5 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 15 And e.Row = 5 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 16 And e.Row = 5 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 17 And e.Row = 5 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 18 And e.Row = 5 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
 
 
         If e.Column = 6 And e.Row = 6 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 7 And e.Row = 6 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 8 And e.Row = 6 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 9 And e.Row = 6 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 10 And e.Row = 6 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 11 And e.Row = 6 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 12 And e.Row = 6 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 13 And e.Row = 6 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 14 And e.Row = 6 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 15 And e.Row = 6 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 16 And e.Row = 6 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 17 And e.Row = 6 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 18 And e.Row = 6 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
         If e.Column = 19 And e.Row = 6 Then
-            e.Graphics.FillRectangle(buro2, e.CellBounds)
+            e.Graphics.FillRectangle(darkerBrush, e.CellBounds)
         End If
-        buro2.Dispose()
-        buro3.Dispose()
+        darkerBrush.Dispose()
+        lighterBrush.Dispose()
     End Sub
     ''' <summary>
     ''' Re-applies TopMost when a child window closes, but only if the user had turned it on. If
