@@ -35,11 +35,11 @@ Partial Class q2EH
         'LayoutPanel
         '
         Me.LayoutPanel.ColumnCount = 21
-        For column As Integer = 0 To 20
-            Me.LayoutPanel.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0! / 21))
+        For column As Integer = 0 To Me.LayoutPanel.ColumnCount - 1
+            Me.LayoutPanel.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0! / Me.LayoutPanel.ColumnCount))
         Next
         Me.LayoutPanel.RowCount = 7
-        For row As Integer = 0 To 6
+        For row As Integer = 0 To Me.LayoutPanel.RowCount - 1
             Me.LayoutPanel.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
         Next
         Me.LayoutPanel.Dock = System.Windows.Forms.DockStyle.Top
